@@ -633,7 +633,7 @@ Public Class Form1
         End If
 
 
-        For Each val In ipOctets
+        For Each val As Integer In ipOctets
             If val < 0 Or val > 255 Then
                 MsgBox("The values in your IP must be between 0 and 255." + vbCrLf + _
                        "Please check your values and try again.", _
