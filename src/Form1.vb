@@ -20,6 +20,7 @@ Public Class Form1
     ''' 0 shows the user settings and 1 the advanced settings. It is also used by Load Config.
     ''' </summary>
     Private mShowConfigType As Integer
+    Private mConfigPanelChanging As Boolean
     Private NAME_SHOW_CONFIG_OPTIONS As String = "panelShowConfig"
     Private mLastSentFileName As String
     Private mSelectAll As CheckBox
@@ -178,9 +179,12 @@ Public Class Form1
     ''' The config panel is filled from here, not from showConfig. showConfig sets Enabled False and
     ''' then True once mPrnModel is read. The False step makes sure the change to True is raised
     ''' even when the panel was already enabled. Any other code that enables pHasConfigs must have
-    ''' mPrnModel set first.
+    ''' mPrnModel set first. Under Mono a modal dialog disables and re-enables the whole form, which
+    ''' raises this event too, so only a change that showConfig makes (mConfigPanelChanging) is taken.
     ''' </summary>
     Private Sub pHasConfigs_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pHasConfigs.EnabledChanged
+        If Not mConfigPanelChanging Then Exit Sub
+        mConfigPanelChanging = False
         If pHasConfigs.Enabled = True Then
             'if we are not enabled, then be invisible too.
             'This is needed for USB
@@ -209,6 +213,7 @@ Public Class Form1
     ' Load the user configuration to the Settings form.
     Private Sub showConfig()
         showPanel(Nothing)
+        mConfigPanelChanging = True
         pHasConfigs.Enabled = False
         'First, be sure we have just one prn selected
         If Not onlyOnePrinter() Then
@@ -232,6 +237,7 @@ Public Class Form1
         setPrnModel(mCommPortal.PrinterMsg)
 
         SetWaitCursor.Hide()
+        mConfigPanelChanging = True
         pHasConfigs.Enabled = True
     End Sub
 
@@ -759,9 +765,29 @@ Public Class Form1
     End Sub
 
     Private Sub showPrinterStatus(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbUSBPrinters.DoubleClick, lbLANPrinters.DoubleClick
+        Dim row As ListViewItem = sender.SelectedItems(0)
+        If mCommPortal.CommType = PrinterComm.COMM_LAN Then
+            SetIPaddress(row.Text)
+        Else
+            SetPrnPortName(row.SubItems(1).Text)
+        End If
+        SetWaitCursor.Show()
+        Dim status As Prn_Status = doPrnStatus()
+        SetWaitCursor.Hide()
+        row.BackColor = status.ItemColor
+        MsgBox(status.ItemText, , "Printer Status")
     End Sub
 
+    ''' <summary>
+    ''' Reads the host status (~HS) of the printer mCommPortal points at. No answer gives Unknown.
+    ''' </summary>
     Private Function doPrnStatus() As Prn_Status
+        mCommPortal.PrinterMsg = Nothing
+        If mCommPortal.openPorts() Then
+            mCommPortal.SendMsg("~HS")
+            mCommPortal.closePorts()
+        End If
+        Return New Prn_Status(mCommPortal.PrinterMsg)
     End Function
 
     Private Sub listCBIs() Handles bListCBIs.Click
@@ -916,7 +942,7 @@ Public Class Form1
                     ' A VB array bound of FileLength gives FileLength + 1 bytes. CInt throws for
                     ' files over 2 GB, which lands in the Catch.
                     Dim Data(CInt(FileLength)) As Byte
-                    Dim Read As Integer = myStr.Read(Data, 0, FileLength - 1)
+                    Dim Read As Integer = myStr.Read(Data, 0, FileLength)
                     ' ASCII decoding turns every byte above 127 into "?".
                     sFileContents &= System.Text.ASCIIEncoding.ASCII.GetString(Data, 0, Read)
                 End If
