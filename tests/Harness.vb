@@ -65,7 +65,8 @@ Public Class App
     End Function
 
     Public Function Member(ByVal name As String) As Object
-        Return GetType(Form1).GetField(name, Hidden).GetValue(Form)
+        ' A WithEvents member keeps its value in a field named with a leading underscore.
+        Return If(GetType(Form1).GetField(name, Hidden), GetType(Form1).GetField("_" & name, Hidden)).GetValue(Form)
     End Function
 
     Public Function Run(ByVal name As String, ParamArray args() As Object) As Object
