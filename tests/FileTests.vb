@@ -9,9 +9,24 @@ Public Class FileTests
             IO.File.WriteAllText(file, "HELLO LABEL")
             app.Answers.Enqueue(file)
             app.Click("bLANSendFile")
-            IO.File.WriteAllText("/tmp/seen.log", String.Join(vbLf, app.Seen) & vbLf & CStr(app.Member("mLastSentFileName")) & vbLf & DirectCast(app.Member("mPrnListBox"), ListView).Items.Count & String.Join(vbLf, a.Log) & vbLf & String.Join(vbLf, b.Log))
             Assert.Contains(a.Log, Function(l) l.Contains("HELLO LABEL"))
             Assert.Contains(b.Log, Function(l) l.Contains("HELLO LABEL"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SendFirmwareCarriesTheBytesToEveryCheckedUsbPrinter()
+        Using bench As New Bench, app As New App
+            Dim a As StandInPrinter = bench.Usb(), b As StandInPrinter = bench.Usb()
+            app.UseUsb(a)
+            app.Check(a.Name, b.Name)
+            Dim file As String = IO.Path.GetTempFileName()
+            IO.File.WriteAllBytes(file, Text.Encoding.ASCII.GetBytes("FIRMWARE IMAGE 1.0"))
+            app.Answers.Enqueue(file)
+            app.Click("bSendFirmware")
+            Assert.True(app.Said("Firmware has been sent."))
+            Assert.Contains(a.Log, Function(l) l.Contains("FIRMWARE IMAGE 1.0"))
+            Assert.Contains(b.Log, Function(l) l.Contains("FIRMWARE IMAGE 1.0"))
         End Using
     End Sub
 End Class

@@ -158,6 +158,10 @@ Public Class App
             For Each box As Control In controls.Where(Function(c) TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso DirectCast(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown))
                 box.Text = answer
             Next
+            ' A folder dialog: its first folder, the one it starts in.
+            For Each tree As TreeView In controls.OfType(Of TreeView)
+                tree.SelectedNode = tree.Nodes(0)
+            Next
             controls.OfType(Of Button).First(Function(b) {"OK", "Open", "Save"}.Contains(b.Text)).PerformClick()
         Next
     End Sub
