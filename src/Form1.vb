@@ -180,12 +180,14 @@ Public Class Form1
     ''' then True once mPrnModel is read. The False step makes sure the change to True is raised
     ''' even when the panel was already enabled. Any other code that enables pHasConfigs must have
     ''' mPrnModel set first. Under Mono a modal dialog disables and re-enables the whole form, which
-    ''' raises this event too, so only a change that showConfig makes (mConfigPanelChanging) is taken.
+    ''' raises this event too, so that is passed over and only showConfig's enabling (mConfigPanelChanging)
+    ''' fills the panel.
     ''' </summary>
     Private Sub pHasConfigs_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pHasConfigs.EnabledChanged
-        If Not mConfigPanelChanging Then Exit Sub
-        mConfigPanelChanging = False
+        If Not Me.Enabled Then Exit Sub
         If pHasConfigs.Enabled = True Then
+            If Not mConfigPanelChanging Then Exit Sub
+            mConfigPanelChanging = False
             'if we are not enabled, then be invisible too.
             'This is needed for USB
             showPanel(pHasConfigs)
@@ -213,7 +215,6 @@ Public Class Form1
     ' Load the user configuration to the Settings form.
     Private Sub showConfig()
         showPanel(Nothing)
-        mConfigPanelChanging = True
         pHasConfigs.Enabled = False
         'First, be sure we have just one prn selected
         If Not onlyOnePrinter() Then
@@ -497,9 +498,10 @@ Public Class Form1
                 sender.Text = theCData.changed
                 mConfigList(sender.Tag) = theCData
             Else
-                ' A rejected value is replaced in the box by the printer's currentValue.
+                ' A rejected value is replaced in the box, and in the list, by the printer's currentValue.
                 sender.Text = theCData.currentValue
                 theCData.changed = Nothing
+                mConfigList(sender.Tag) = theCData
             End If
 
         End If

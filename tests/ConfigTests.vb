@@ -53,6 +53,9 @@ Public Class ConfigTests
 
             app.Raise(rowControl(Of PictureBox)(app, "PAPER POSITION"), "Click")
             Assert.True(app.Said("Values: -10.00 to 10.00 MM"))
+            ' The dialog leaves the panel as it was: shown, and read from the printer once.
+            Assert.True(app.Ctl(Of Panel)("pHasConfigs").Visible)
+            Assert.Single(printer.Log.Where(Function(l) l.Contains("SEND CONFIG")))
 
             app.Ctl(Of ComboBox)("tbFUNCTIONSELECT").SelectedItem = "CUTTER"
             app.Pump()
@@ -77,9 +80,14 @@ Public Class ConfigTests
             length.Text = "50"
             app.Raise(length, "Leave")
             rowControl(Of CheckBox)(app, "LABEL LENGTH").Checked = True
+            Dim position As TextBox = app.Ctl(Of TextBox)("tbPAPERPOSITION")
+            position.Text = "50"
+            app.Raise(position, "Leave")
+            rowControl(Of CheckBox)(app, "PAPER POSITION").Checked = True
             app.Check(a.Address, b.Address)
             app.Click("bConfigCommit")
             Assert.Equal({"50", "50"}, {a.Settings("LABEL LENGTH"), b.Settings("LABEL LENGTH")})
+            Assert.Equal("0", a.Settings("PAPER POSITION"))
             Assert.Contains("Trying " & b.Address & " ...Success", app.Ctl(Of RichTextBox)("rtbCommitConfigResults").Text)
         End Using
     End Sub

@@ -9,6 +9,7 @@ Public Class StartTests
         Using app As New App
             Assert.Equal("How is your printer connected?", app.Ctl(Of Label)("lChooseConnType").Text)
             Assert.True(app.Ctl(Of Button)("bUseLAN").Visible And app.Ctl(Of Button)("bUseUSB").Visible)
+            Assert.False(app.Ctl(Of Panel)("pHasConfigs").Visible)
         End Using
     End Sub
 End Class
