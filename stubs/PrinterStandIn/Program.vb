@@ -10,7 +10,8 @@ Module Program
             printers.Add(New StandInPrinter(p.Key, p.Value))
         Next
         For i As Integer = 0 To args.Length - 2
-            If args(i) = "--paused" Then printers.Find(Function(p) p.Address = args(i + 1)).Paused = True
+            Dim address As String = args(i + 1)
+            If args(i) = "--paused" Then printers.Find(Function(p) p.Address = address).Paused = True
         Next
         For Each p As StandInPrinter In printers
             p.Start()

@@ -1,12 +1,6 @@
 ' Stand-in for a label printer, a device this machine lacks. One printer on one loopback address:
 ' raw commands on TCP 9100, the two HTTP status pages on port 80 and an SNMP v1 agent on UDP 161.
 ' It logs every command it takes; what it "prints" is only logged.
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports PrinterUtility
-Imports SnmpSharpNet
 
 Public Class StandInPrinter
     Private Shared ReadOnly Latin1 As Encoding = Encoding.GetEncoding(28591)
