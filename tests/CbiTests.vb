@@ -3,12 +3,6 @@ Public Class CbiTests
         Return app.Ctl(Of ListView)(list).Items.Cast(Of ListViewItem).Select(Function(r) String.Join("|", r.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))).ToArray()
     End Function
 
-    Private Shared Sub checkFile(ByVal app As App, ByVal list As String, ByVal name As String)
-        For Each r As ListViewItem In app.Ctl(Of ListView)(list).Items
-            r.Checked = r.Text = name
-        Next
-    End Sub
-
     Private Shared Function printerWithFiles(ByVal bench As Bench) As StandInPrinter
         Dim p As StandInPrinter = bench.Lan()
         p.Files("E:DEMO.BAS") = "10 PRINT 1"
@@ -34,7 +28,7 @@ Public Class CbiTests
             Dim p As StandInPrinter = printerWithFiles(bench)
             app.UseLan(p)
             app.Click("bListCBIs")
-            checkFile(app, "lbCBIs", "E:OTHER.BAS")
+            app.CheckIn(app.Ctl(Of ListView)("lbCBIs"), "E:OTHER.BAS")
             app.Click("bSetAutoexec")
             Assert.Contains("^JIE:OTHER.BAS", p.Files("E:AUTOEXEC.ZPL"))
             Assert.Equal("ON", p.Settings("AUTO EXEC PRINT"))
@@ -74,10 +68,10 @@ Public Class CbiTests
             Dim p As StandInPrinter = printerWithFiles(bench)
             app.UseLan(p)
             app.Click("bListCBIs")
-            checkFile(app, "lbCBIs", "E:OTHER.BAS")
+            app.CheckIn(app.Ctl(Of ListView)("lbCBIs"), "E:OTHER.BAS")
             app.Click("bDeleteCBI")
             Assert.Equal({"E:DEMO.BAS|AUTOEXEC"}, listed(app, "lbCBIs"))
-            checkFile(app, "lbFonts", "E:LOGO.GRF")
+            app.CheckIn(app.Ctl(Of ListView)("lbFonts"), "E:LOGO.GRF")
             app.Click("bDeleteFont")
             Assert.Equal({"E:AUTOEXEC.ZPL", "E:DEMO.BAS"}, p.Files.Keys.OrderBy(Function(k) k))
             Assert.Empty(listed(app, "lbFonts"))

@@ -127,7 +127,12 @@ Public Class App
 
     ''' <summary>Checks the printer rows that show the text, the other rows unchecked.</summary>
     Public Sub Check(ParamArray texts() As String)
-        For Each r As ListViewItem In DirectCast(Member("mPrnListBox"), ListView).Items
+        CheckIn(DirectCast(Member("mPrnListBox"), ListView), texts)
+    End Sub
+
+    ''' <summary>Checks the rows of a list that show the text, the other rows unchecked.</summary>
+    Public Sub CheckIn(ByVal list As ListView, ParamArray texts() As String)
+        For Each r As ListViewItem In list.Items
             r.Checked = r.SubItems.Cast(Of ListViewItem.ListViewSubItem).Any(Function(s) texts.Contains(s.Text))
         Next
     End Sub
