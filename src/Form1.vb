@@ -273,7 +273,7 @@ Public Class Form1
                     ' is at y = 3 and its first item row at y = 20.
                     .Location = New Point(rowLeftSpace, spaceBetweenItems * rowHeight + totalRowHeight + verticalPixelDelta)
                     .Name = "configPos" + CStr(spaceBetweenItems)
-                    .Size = New Size(nameLabelWidth, 13)
+                    .Size = New Size(nameLabelWidth, 14)
                     .Font = New Font(nameLabel.Font, FontStyle.Bold)
                 End With
                 pHasConfigSettings.Controls.Add(nameLabel)
@@ -295,7 +295,7 @@ Public Class Form1
                 .Text = configItem.description
                 .Location = New Point(totalRowWidth, currentRowTop + verticalPixelDelta)
                 .Name = "configPos" + CStr(spaceBetweenItems)
-                .Size = New Size(nameLabelWidth, 13)
+                .Size = New Size(nameLabelWidth, 14)
             End With
             pHasConfigSettings.Controls.Add(nameLabel)
 
@@ -322,7 +322,7 @@ Public Class Form1
                     With unitLabel
                         .Location = New Point(unitLabelLeftStart, currentRowTop + verticalPixelDelta)
                         .Text = configItem.unit
-                        .Size = New Size(unitLabelWidth, 13)
+                        .Size = New Size(unitLabelWidth, 14)
                         .Name = "l" + Replace(configItem.vueCmd, " ", "")
                     End With
 
@@ -356,6 +356,8 @@ Public Class Form1
                         .Size = New Size(inputBoxWidth, 13)
                         .Name = "tb" + Replace(configItem.vueCmd, " ", "")
                     End With
+                    AddHandler EditBox.Leave, AddressOf confTextChanged
+                    AddHandler EditBox.KeyPress, AddressOf valueChanged
                     pHasConfigSettings.Controls.Add(EditBox)
                     totalRowWidth = totalRowWidth + inputBoxWidth + horizontalSpacing
                 End If
@@ -963,9 +965,10 @@ Public Class Form1
 
             ' Keeps only the first one to eight letters or digits of the name. "label01.bas" gives
             ' "LABEL01" and "myprogram.bas" gives "MYPROGRA". A name that does not begin with a
-            ' letter or digit makes rMatchCol(0) throw when the prompt is built.
+            ' letter or digit proposes nothing; a refused entry is asked again with the same proposal.
             Dim fNameRegX As String = "^([a-zA-Z0-9]{1,8})"
             Dim rMatchCol As MatchCollection = Regex.Matches(sFile, fNameRegX)
+            Dim proposedName As String = If(rMatchCol.Count > 0, rMatchCol(0).Value.ToUpper + ".BAS", "")
             ' Asks again until the entry starts with a letter or digit. Cancel or an empty entry
             ' leaves without uploading. Only the matched part, upper-cased and without extension,
             ' is sent.
@@ -975,7 +978,7 @@ Public Class Form1
                              "Valid characters are A-Z0-1 and the " + vbCrLf + _
                              "name must be 8 characters or less", _
                              "Verify File Name", _
-                             rMatchCol(0).Value.ToUpper + ".BAS")
+                             proposedName)
                 If sFile.Length = 0 Then Exit Sub
                 rMatchCol = Regex.Matches(sFile, fNameRegX)
             Loop While rMatchCol.Count = 0

@@ -49,9 +49,10 @@ Public Class CbiTests
             Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "label01.bas")
             IO.File.WriteAllText(file, "10 PRINT 1" & vbCrLf & "20 END")
             app.Answers.Enqueue(file)
+            app.Answers.Enqueue("_bad")
             app.Answers.Enqueue("MYPROG")
             app.Click("bAddCBI")
-            Assert.True(app.Said("Verify File Name"))
+            Assert.Equal(2, app.Seen.FindAll(Function(s) s.Contains("Verify File Name")).Count)
             Assert.Equal("10 PRINT 1" & vbLf & "20 END", p.Files("E:MYPROG.BAS"))
             Assert.Equal({"E:MYPROG.BAS|"}, listed(app, "lbCBIs"))
 

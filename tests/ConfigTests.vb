@@ -33,6 +33,16 @@ Public Class ConfigTests
             app.Answers.Enqueue("ADVANCED_SETTINGS_PASSWORD")
             app.Click("bLANShowConfigAdv")
             Assert.Equal(printer.Address, app.Ctl(Of TextBox)("tbNETWORKADDRESS").Text)
+            Dim gateway As TextBox = app.Ctl(Of TextBox)("tbGATEWAYADDRESS"), mask As TextBox = app.Ctl(Of TextBox)("tbSUBNETMASK")
+            gateway.Text = "10.0.0.1"
+            app.Raise(gateway, "Leave")
+            mask.Text = "999.1.2.3"
+            app.Raise(mask, "Leave")
+            Assert.Equal("255.255.255.0", mask.Text)
+            rowControl(Of CheckBox)(app, "GATEWAY ADDRESS").Checked = True
+            rowControl(Of CheckBox)(app, "SUBNET MASK").Checked = True
+            app.Click("bConfigCommit")
+            Assert.Equal({"10.0.0.1", "255.255.255.0"}, {printer.Settings("GATEWAY ADDRESS"), printer.Settings("SUBNET MASK")})
         End Using
     End Sub
 
