@@ -339,8 +339,6 @@ Public Class Form1
                         ' these exact keys. Only useTab rows get an "l" unit label.
                         .Name = "tb" + Replace(configItem.vueCmd, " ", "")
                     End With
-                    AddHandler EditBox.Leave, AddressOf confTextChanged
-                    AddHandler EditBox.KeyPress, AddressOf valueChanged
 
                     pHasConfigSettings.Controls.Add(EditBox)
                     pHasConfigSettings.Controls.Add(unitLabel)
@@ -356,11 +354,11 @@ Public Class Form1
                         .Size = New Size(inputBoxWidth, 13)
                         .Name = "tb" + Replace(configItem.vueCmd, " ", "")
                     End With
-                    AddHandler EditBox.Leave, AddressOf confTextChanged
-                    AddHandler EditBox.KeyPress, AddressOf valueChanged
                     pHasConfigSettings.Controls.Add(EditBox)
                     totalRowWidth = totalRowWidth + inputBoxWidth + horizontalSpacing
                 End If
+                AddHandler EditBox.Leave, AddressOf confTextChanged
+                AddHandler EditBox.KeyPress, AddressOf valueChanged
 
                 ' Address rows get no help icon.
                 If configItem.vueCmd <> "NETWORK ADDRESS" And configItem.vueCmd <> "SUBNET MASK" And _
