@@ -796,6 +796,7 @@ Public Class Form1
 
         SetWaitCursor.Show()
         If Not onlyOnePrinter() Then
+            SetWaitCursor.Hide()
             Exit Sub
         End If
 
@@ -1106,10 +1107,10 @@ Public Class Form1
                 myStr = objFbrowser.OpenFile()
                 If (myStr IsNot Nothing) Then
                     Dim FileLength As Long = myStr.Length
-                    ' Data has one element more than the file. Read counts the bytes actually
-                    ' read. A read error leaves Read at 0, so the empty-file message follows the
-                    ' error message.
-                    Dim Data(CInt(FileLength)) As Byte
+                    ' Data holds exactly the file's bytes. Read counts the bytes actually read.
+                    ' A read error leaves Read at 0, so the empty-file message follows the error
+                    ' message.
+                    Dim Data(CInt(FileLength) - 1) As Byte
                     Read = myStr.Read(Data, 0, FileLength)
 
                     ' mFileIsBinary is only True while bSendFirmware_Click is running. Firmware
@@ -1159,6 +1160,7 @@ Public Class Form1
                     mgPtrs = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(theLength)
                     System.Runtime.InteropServices.Marshal.Copy(sFileContentStr, 0, mgPtrs, theLength)
                     RawPrinterHelper.SendBytesToPrinter(port, mgPtrs, theLength)
+                    System.Runtime.InteropServices.Marshal.FreeCoTaskMem(mgPtrs)
                 Else
                     SetPrnPortName(port)
                     mCommPortal.sendContent(sFileContentStr)
@@ -1276,13 +1278,14 @@ Public Class Form1
             Exit Sub
         End If
 
-        mCommPortal.openPorts()
+        Dim portsOpen As Boolean = mCommPortal.openPorts()
         If Not mCommPortal.stopCBI() Then
             MsgBox("Printer " + mPrnListBox.CheckedItems(0).Text + " did not respond." + vbCrLf _
                                 + "", _
                                 MsgBoxStyle.OkOnly, _
                                 "ShowConfig Message")
 
+            If portsOpen Then mCommPortal.closePorts()
             Exit Sub
         End If
 
@@ -1291,6 +1294,7 @@ Public Class Form1
         browseSaveDir.RootFolder = Environment.SpecialFolder.Personal
         If browseSaveDir.ShowDialog <> System.Windows.Forms.DialogResult.OK Then
             browseSaveDir.Dispose()
+            mCommPortal.closePorts()
             Exit Sub
         End If
         Dim selectedSaveDiretory As String = browseSaveDir.SelectedPath
@@ -1405,8 +1409,8 @@ Public Class Form1
             mGalriVo.License = "{YOUR-LICENSE-KEY}"
             Return True
         Catch ex As System.Exception
-            Dim errstr As String = "Seagull DriverAutomationLibrary Initialization failure." + "\n"
-            errstr += "Did you install Seagull driver version 7.3.8.0 or newer?" + "\n\n"
+            Dim errstr As String = "Seagull DriverAutomationLibrary Initialization failure." + vbCrLf
+            errstr += "Did you install Seagull driver version 7.3.8.0 or newer?" + vbCrLf + vbCrLf
             errstr += "Execption message: "
             errstr += ex.Message
             MessageBox.Show(errstr, "DriverAutomationLibrary Access Failure")

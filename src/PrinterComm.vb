@@ -157,7 +157,7 @@ Public Class PrinterComm
                                               "560 PRINT #1 " & Chr(34) & "THE_END_FP^XZ" & Chr(34), _
                                               "570 PRINT #1 " & Chr(34) & "^XA" & Chr(34), _
                                               "580 PRINT #1 " & Chr(34) & "^FO5,5^A0N,35,35^FDData captured^FS" & Chr(34), _
-                                              "590 PRINT #1 " & Chr(34) & "^FO5,45^A0N,35,35^FDSaved as E:CAPT" & Chr(34) & " ; fileNum ; " & Chr(34) & ".ZPL^FD" & Chr(34), _
+                                              "590 PRINT #1 " & Chr(34) & "^FO5,45^A0N,35,35^FDSaved as E:CAPT" & Chr(34) & " ; fileNum ; " & Chr(34) & ".ZPL^FS" & Chr(34), _
                                               "600 PRINT #1 " & Chr(34) & "^XZ" & Chr(34), _
                                               "610 fileNum = fileNum + 1", _
                                               "620 GOTO 320", _
@@ -351,18 +351,18 @@ Public Class PrinterComm
     ''' </summary>
     Private Function createLANclient() As Boolean
 
-        ' The Dns lookups and IPAddress.Parse run before the Try. A host name or malformed address
-        ' in mPrinterIP throws to the caller instead of returning False.
-        Dim sHostName As String = Dns.GetHostName()
-        Dim sIPAddress As String = Dns.GetHostEntry(sHostName).AddressList(0).ToString()
-
-        Dim localEndPoint As New IPEndPoint(IPAddress.Parse(sIPAddress), Me.PRINTER_PORT)
-        Dim ipEndPoint2 As New IPEndPoint(IPAddress.Parse(Me.mPrinterIP), Me.PRINTER_PORT)
-
         ' The 2000 ms limit applies to reads only. The TcpClient constructor connects
         ' synchronously and uses its own connect timeout.
         Dim timeout As Integer = 2000
+        ' The Dns lookups and IPAddress.Parse run inside the Try, so a failed lookup or a malformed
+        ' address in mPrinterIP returns False.
         Try
+            Dim sHostName As String = Dns.GetHostName()
+            Dim sIPAddress As String = Dns.GetHostEntry(sHostName).AddressList(0).ToString()
+
+            Dim localEndPoint As New IPEndPoint(IPAddress.Parse(sIPAddress), Me.PRINTER_PORT)
+            Dim ipEndPoint2 As New IPEndPoint(IPAddress.Parse(Me.mPrinterIP), Me.PRINTER_PORT)
+
             mTCP_Client = New TcpClient(Me.mPrinterIP, Me.PRINTER_PORT)
             Me.mTCP_Client.ReceiveTimeout = timeout
 
@@ -491,7 +491,8 @@ Public Class PrinterComm
     Private Function SendUsbMsg(ByVal msg, Optional ByVal waitForIt = True, Optional ByVal moreCommands = False)
         Dim response As String = String.Empty
         Dim theUSBprinter As String = Me.mPrinterUSBName
-        Dim TheMessage As String = msg
+        ' A Byte array is carried as Latin-1 text, one character per byte, so its bytes go unchanged.
+        Dim TheMessage As String = If(TypeOf msg Is String, msg, Text.Encoding.GetEncoding(28591).GetString(msg))
         Try
             Dim asynchronousPrinter As PrinterInterface = New PrinterInterface(theUSBprinter)
             Dim asynchronousInvoker As AsyncQueryPrinter_FP = New AsyncQueryPrinter_FP(AddressOf asynchronousPrinter.QueryPrinter)
@@ -559,8 +560,8 @@ Public Class PrinterComm
     ''' <summary>
     ''' Walks the printer device-interface keys and matches "USB" plus the Port Number padded to
     ''' three digits, e.g. 1 → "USB001". A missing Port Number converts to 0 and gives "USB000".
-    ''' Returns Nothing when no key matches or any key is missing, because the resulting exception
-    ''' is caught.
+    ''' A key without Device Parameters is skipped. Returns Nothing when no key matches or the
+    ''' device-classes key is missing, because the resulting exception is caught.
     ''' </summary>
     Private Function getUSBport(ByVal usbPortName) As String
         Dim devicePath As String = Nothing
@@ -575,8 +576,11 @@ Public Class PrinterComm
             Dim keyNames() As String = rkUSBstor.GetSubKeyNames()
             Dim i As Integer = 0
             For i = 0 To rkUSBstor.SubKeyCount - 1
-                portDescription = rkUSBstor.OpenSubKey(keyNames(i).ToString() + "\#\Device Parameters").GetValue("Port Description")
-                thisPortName = "USB" & CType(rkUSBstor.OpenSubKey(keyNames(i).ToString() + "\#\Device Parameters").GetValue("Port Number"), Integer).ToString.PadLeft(3, "0")
+                Using deviceParameters As RegistryKey = rkUSBstor.OpenSubKey(keyNames(i).ToString() + "\#\Device Parameters")
+                    If deviceParameters Is Nothing Then Continue For
+                    portDescription = deviceParameters.GetValue("Port Description")
+                    thisPortName = "USB" & CType(deviceParameters.GetValue("Port Number"), Integer).ToString.PadLeft(3, "0")
+                End Using
                 If thisPortName = usbPortName Then
                     Dim tmpStr As String
                     tmpStr = keyNames(i)

@@ -55,9 +55,9 @@ Public Structure Prn_Status
         Else
             'Should only be recieving a USB ON or USB OFF state.
             If HS_string = "USBON" Then
-                errorState = -1
+                errorState = -2
             ElseIf HS_string = "USBOFF" Then
-                errorState = -1
+                errorState = -3
             Else
                 errorState = -1
             End If
@@ -65,6 +65,10 @@ Public Structure Prn_Status
         'Set status to Unknown
         If errorState = -1 Then
             Status = StatusTypes.UNKNOWN
+        ElseIf errorState = -2 Then
+            Status = StatusTypes.ONLINE
+        ElseIf errorState = -3 Then
+            Status = StatusTypes.OFFLINE
         ElseIf errorState = 0 Then
             Status = StatusTypes.READY
             'Set status to Paused

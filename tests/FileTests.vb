@@ -25,8 +25,13 @@ Public Class FileTests
             app.Answers.Enqueue(file)
             app.Click("bSendFirmware")
             Assert.True(app.Said("Firmware has been sent."))
-            Assert.Contains(a.Log, Function(l) l.Contains("FIRMWARE IMAGE 1.0"))
-            Assert.Contains(b.Log, Function(l) l.Contains("FIRMWARE IMAGE 1.0"))
+            Assert.Contains("PRINT 18 bytes: FIRMWARE IMAGE 1.0", a.Log)
+            Assert.Contains("PRINT 18 bytes: FIRMWARE IMAGE 1.0", b.Log)
+            ' Bytes handed to the USB path of SendMsg go as they are.
+            Dim portal As PrinterComm = app.Member("mCommPortal")
+            portal.SetUSBPrinterName(a.Name)
+            portal.sendContent(Text.Encoding.ASCII.GetBytes("RAW BYTES"))
+            Assert.Contains("PRINT 9 bytes: RAW BYTES", a.Log)
         End Using
     End Sub
 End Class

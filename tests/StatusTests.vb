@@ -39,7 +39,8 @@ Public Class StatusTests
         Assert.Equal("Paused", New Prn_Status(line1(0, 1) & line2(0) & line3).ItemText)
         Assert.Equal("Needs Attn", New Prn_Status(line1(0, 0) & line2(1) & line3).ItemText)
         Assert.Equal("Needs Attn", New Prn_Status(line1(1, 1) & line2(0) & line3).ItemText)
-        Dim shortReply As New Prn_Status("USBON")
-        Assert.Equal({"Unknown", Color.DarkKhaki.Name}, {shortReply.ItemText, shortReply.ItemColor.Name})
+        Dim usbOn As New Prn_Status("USBON")
+        Assert.Equal({"On Line", Color.LightSeaGreen.Name}, {usbOn.ItemText, usbOn.ItemColor.Name})
+        Assert.Equal("Off Line", New Prn_Status("USBOFF").ItemText)
     End Sub
 End Class
