@@ -125,9 +125,9 @@ Public Class Form1
                                 "operation of the printer.  Enter password to continue"
         Dim title As String = "Edit Advanced Settings"
         Dim defaultValue As String = ""
-        Dim g1 As Object
-        g1 = InputBox(message, title, defaultValue)
-        If g1 = "ADVANCED_SETTINGS_PASSWORD" Then
+        Dim password As Object
+        password = InputBox(message, title, defaultValue)
+        If password = "ADVANCED_SETTINGS_PASSWORD" Then
             ' Advanced settings are shown only when the entry matches. Cancel returns an empty
             ' string and does nothing.
             mShowConfigType = 1
@@ -703,9 +703,9 @@ Public Class Form1
         oids(1) = "1.3.6.1.2.1.25.3.2.1.3.1"    'MR "model" label <description>CLE-9N001
         oids(2) = "1.3.6.1.4.1.1229.2.1.3.0"    'PS "MAC 00 C0 EB"
 
-        Dim pIP As String = "public"
+        Dim community As String = "public"
 
-        Dim snmp As New SnmpSharpNet.SimpleSnmp(theIp, pIP)
+        Dim snmp As New SnmpSharpNet.SimpleSnmp(theIp, community)
         snmp.Timeout = 50
         Dim result As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.[Get](SnmpSharpNet.SnmpVersion.Ver1, oids)
         Console.WriteLine("  -> 2")
@@ -1206,8 +1206,8 @@ Public Class Form1
             Dim dIDlist() As String = Split(devIDstr, "=")
             devIDstr = dIDlist(1)
             If InStr(devIDstr, "CITIZEN") <> 0 Then
-                Dim xf As Object = objWmi.ExecQuery("Select * From Win32_PnPEntity" + " Where " + "DeviceID = '" + Replace(devIDstr, "'", "\'") + "'")
-                For Each x As Object In xf
+                Dim pnpEntities As Object = objWmi.ExecQuery("Select * From Win32_PnPEntity" + " Where " + "DeviceID = '" + Replace(devIDstr, "'", "\'") + "'")
+                For Each x As Object In pnpEntities
                     Console.WriteLine("---------------------------")
                     Console.WriteLine(x.Description)
                     Console.WriteLine(x.PnPDeviceID)
@@ -1369,8 +1369,8 @@ Public Class Form1
 
     Private Sub bTestButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bTestButton.Click
         Dim ip As String = "192.168.0.14"
-        Dim pIP As String = "public"
-        Dim snmp As New SnmpSharpNet.SimpleSnmp(ip, pIP)
+        Dim community As String = "public"
+        Dim snmp As New SnmpSharpNet.SimpleSnmp(ip, community)
         Dim oids(2) As String
         oids(0) = "1.3.6.1.2.1.1.1.0"           '.1.3.6.1.2.1.1.1.0 = STRING: "HW: PRINTSERVER / FW: FB_RELEASE"
         oids(1) = "1.3.6.1.2.1.25.3.2.1.3.1"    'MR "model" label <description>CLE-9N001
@@ -1381,9 +1381,9 @@ Public Class Form1
             Console.WriteLine("we got result")
             Dim r() As SnmpSharpNet.AsnType = result.Values.ToArray()
             Console.WriteLine("r1: " + r(0).ToString)
-            Dim vlan1 As Integer = InStr(r(0).ToString, "PRINTSERVER")
-            Dim vlan2 As Integer = InStr(r(1).ToString, "CITIZEN")
-            Dim vlan3 As Integer = InStr(r(2).ToString, "00 C0 EB")
+            Dim printServerPos As Integer = InStr(r(0).ToString, "PRINTSERVER")
+            Dim citizenPos As Integer = InStr(r(1).ToString, "CITIZEN")
+            Dim macPos As Integer = InStr(r(2).ToString, "00 C0 EB")
             Dim marker As String = "sample"
 
         End If

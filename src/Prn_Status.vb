@@ -12,22 +12,22 @@ Public Structure Prn_Status
     Public ItemText As String
     Public statusColor() As System.Drawing.Color
     Public statusText() As String
-    Private _p1 As String
+    Private _hsReply As String
     Private PaperOut As Integer '=1
     Private Paused As Integer   '=2
     Private HeadUp As Integer   '=2
     Private RibbonOut As Integer '=2
     Private LabelWaiting As Integer '=2
     Private errorState As Integer
-    Sub New(ByVal p1 As String)
+    Sub New(ByVal hsReply As String)
         ' Subtyped New() to perform initialization for individual instances of the class.
         ' Use the NEW keyword to instantiate this type.
-        _p1 = p1
+        _hsReply = hsReply
         ' Both arrays follow StatusTypes order, so a new enum value needs an entry at the same
         ' position in each.
         Me.statusColor = {Color.LightGreen, Color.LightYellow, Color.Coral, Color.LightSeaGreen, Color.LightSalmon, Color.DarkKhaki}
         Me.statusText = {"Ready", "Paused", "Needs Attn", "On Line", "Off Line", "Unknown"}
-        Parse(_p1)
+        Parse(_hsReply)
     End Sub
     'Parses the response from host.
     Public Sub Parse(ByVal HS_string As Object)
