@@ -84,8 +84,6 @@ Public Class Form1
     Private Sub bUseLAN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bUseLAN.Click
         showEvaluationMsg()
         Try
-            Dim strHostName As String
-            strHostName = System.Net.Dns.GetHostName()
             Dim strIpAddress As String
             ' Suggests the scan base from the first address of this host: its first three octets,
             ' with 14 as the start. An address without dots, such as IPv6, or no address at all,

@@ -323,9 +323,9 @@ Public Class PrinterComm
     Private WAIT_TIMEOUT = 10
     Private PING_TIMEOUT = 10
     ''' <summary>
-    ''' Raw print port; the string converts to 9100 when the field is initialised.
+    ''' Raw print port.
     ''' </summary>
-    Private PRINTER_PORT As Integer = "9100"
+    Private PRINTER_PORT As Integer = 9100
     Private mTCP_Client As TcpClient
     Private mTCP_ClientStream As NetworkStream
     Private mPrinterPortName As String = Nothing
@@ -518,14 +518,10 @@ Public Class PrinterComm
     ''' A failed open returns a handle whose IsInvalid is True instead of throwing.
     ''' </summary>
     Private Function createReadPort(ByVal thePort) As SafeFileHandle
-        Dim asdf As IntPtr
-        Dim readport As SafeFileHandle = NativeMethods.CreateFile(thePort, NativeMethods.EFileAccess.GENERIC_READ, NativeMethods.EFileShare.FILE_SHARE_READ, asdf, NativeMethods.ECreationDisposition.OPEN_ALWAYS, NativeMethods.EFileAttributes.FILE_ATTRIBUTE_NORMAL Or NativeMethods.EFileAttributes.FILE_FLAG_SEQUENTIAL_SCAN, asdf)
-        Return readport
+        Return NativeMethods.CreateFile(thePort, NativeMethods.EFileAccess.GENERIC_READ, NativeMethods.EFileShare.FILE_SHARE_READ, IntPtr.Zero, NativeMethods.ECreationDisposition.OPEN_ALWAYS, NativeMethods.EFileAttributes.FILE_ATTRIBUTE_NORMAL Or NativeMethods.EFileAttributes.FILE_FLAG_SEQUENTIAL_SCAN, IntPtr.Zero)
     End Function
     Private Function createWritePort(ByVal thePort) As SafeFileHandle
-        Dim asdf As IntPtr
-        Dim writeport As SafeFileHandle = NativeMethods.CreateFile(thePort, NativeMethods.EFileAccess.GENERIC_WRITE, NativeMethods.EFileShare.FILE_SHARE_WRITE, asdf, NativeMethods.ECreationDisposition.OPEN_ALWAYS, NativeMethods.EFileAttributes.FILE_ATTRIBUTE_NORMAL Or NativeMethods.EFileAttributes.FILE_FLAG_SEQUENTIAL_SCAN, asdf)
-        Return writeport
+        Return NativeMethods.CreateFile(thePort, NativeMethods.EFileAccess.GENERIC_WRITE, NativeMethods.EFileShare.FILE_SHARE_WRITE, IntPtr.Zero, NativeMethods.ECreationDisposition.OPEN_ALWAYS, NativeMethods.EFileAttributes.FILE_ATTRIBUTE_NORMAL Or NativeMethods.EFileAttributes.FILE_FLAG_SEQUENTIAL_SCAN, IntPtr.Zero)
     End Function
 
     Public Event foundUSBprinter(ByVal usbPort, ByVal description)
@@ -576,15 +572,13 @@ Public Class PrinterComm
             Dim keyNames() As String = rkUSBstor.GetSubKeyNames()
             Dim i As Integer = 0
             For i = 0 To rkUSBstor.SubKeyCount - 1
-                Using deviceParameters As RegistryKey = rkUSBstor.OpenSubKey(keyNames(i).ToString() + "\#\Device Parameters")
+                Using deviceParameters As RegistryKey = rkUSBstor.OpenSubKey(keyNames(i) + "\#\Device Parameters")
                     If deviceParameters Is Nothing Then Continue For
                     portDescription = deviceParameters.GetValue("Port Description")
                     thisPortName = "USB" & CType(deviceParameters.GetValue("Port Number"), Integer).ToString.PadLeft(3, "0")
                 End Using
                 If thisPortName = usbPortName Then
-                    Dim tmpStr As String
-                    tmpStr = keyNames(i)
-                    devicePath = LCase("\\?\" + Microsoft.VisualBasic.Mid(tmpStr, 5, InStr(tmpStr, "{") - 5) + myMFGclass)
+                    devicePath = LCase("\\?\" + Microsoft.VisualBasic.Mid(keyNames(i), 5, InStr(keyNames(i), "{") - 5) + myMFGclass)
                     Console.WriteLine("Printer Found: " & devicePath & vbCr & "Name: " & portDescription & vbCr & "Port: " & thisPortName)
                     Exit For
                 End If
