@@ -114,7 +114,7 @@ Public Class Form1
     End Sub
 
     Private Sub bShowConfig_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bLANShowConfig.Click
-        mShowConfigType = 0
+        mShowConfigType = ConfigPanel.ConfigType.STANDARD
         showConfig()
     End Sub
 
@@ -128,7 +128,7 @@ Public Class Form1
         If password = "ADVANCED_SETTINGS_PASSWORD" Then
             ' Advanced settings are shown only when the entry matches. Cancel returns an empty
             ' string and does nothing.
-            mShowConfigType = 1
+            mShowConfigType = ConfigPanel.ConfigType.FACTORY
             showConfig()
         End If
     End Sub

@@ -67,6 +67,8 @@ Public Class PrinterComm
     ''' and SER streams and moves to the next one after 25 empty checks. Each job is saved as
     ''' E:CAPTn.ZPL between the FP_THE_START and THE_END_FP markers, and a confirmation label is
     ''' printed. Bytes below 32 are written as "CNTRL-n-".
+    ''' fileNum starts at 0 each time the script starts, so numbering begins again at CAPT0 after
+    ''' every restart.
     ''' </summary>
     Private CBI_CAPTURE_BODY As String = String.Join(vbLf, _
                                               "10 OPEN #1 : NAME " & Chr(34) & "ZPL" & Chr(34), _
@@ -345,10 +347,6 @@ Public Class PrinterComm
     Public Sub SetIPaddress(ByVal ip As String)
         Me.mPrinterIP = ip
     End Sub
-    ''' <summary>
-    ''' fileNum starts at 0 each time the script starts, so numbering begins again at CAPT0 after
-    ''' every restart.
-    ''' </summary>
     Private Function createLANclient() As Boolean
 
         ' The 2000 ms limit applies to reads only. The TcpClient constructor connects
