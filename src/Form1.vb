@@ -466,10 +466,10 @@ Public Class Form1
 
                     aLabel.Text = sender.Text
                     If sender.Text = "MM" Then
-                        aTextBox.Text = (Single.Parse(aTextBox.Text) * 25.4).ToString("F2")
+                        aTextBox.Text = (Single.Parse(aTextBox.Text) * PRN_CFG.MM_PER_INCH).ToString("F2")
                         aLabel.Text = "MM"
                     Else
-                        aTextBox.Text = (Single.Parse(aTextBox.Text) / 25.4).ToString("F2")
+                        aTextBox.Text = (Single.Parse(aTextBox.Text) / PRN_CFG.MM_PER_INCH).ToString("F2")
                         aLabel.Text = "INCH"
                     End If
                 Next
